@@ -6,10 +6,13 @@ Imports Windows.Storage.Streams
 Imports Windows.UI.Xaml.Media.Imaging
 Public NotInheritable Class MainPage
     Inherits Page
-    Private rndList As List(Of Integer)
+    Private rndList As New List(Of Integer)
     Private gameTile As SlideTile
     Private num, x, y As Integer
-    Private TileCoords As Double()()
+    Private TileCoords As Double()() = {
+        New Double() {0, 0}, New Double() {130, 0}, New Double() {260, 0},
+        New Double() {0, 130}, New Double() {130, 130}, New Double() {260, 130},
+        New Double() {0, 260}, New Double() {130, 260}, New Double() {260, 260}}
 
     Protected Overrides Sub OnNavigatedTo(e As Windows.UI.Xaml.Navigation.NavigationEventArgs)
 
