@@ -1,4 +1,5 @@
 Imports System.Text.RegularExpressions
+Imports Windows.UI.Xaml
 Imports Xunit
 
 ''' <summary>
@@ -16,5 +17,20 @@ Public Class JobTests
         Dim shown = Regex.Matches(Launch(), "^\d at (0|130|260),(0|130|260)$", RegexOptions.Multiline)
         Assert.Equal(8, shown.Select(Function(m) m.Value.Substring(2)).Distinct().Count())
         Assert.Equal("12345678", Dealt())
+    End Sub
+
+    <Fact>
+    Public Sub ShuffleDealsAgain()
+        Launch()
+        Dim deals As New HashSet(Of String)
+        For i = 1 To 4
+            Dim before = Tiles()
+            Host.Execute("click ShuffleButton")
+            Assert.Equal(8, Tiles().Count)
+            Assert.Empty(Tiles().Intersect(before))
+            Assert.Equal("12345678", Dealt())
+            deals.Add(Cells())
+        Next
+        Assert.True(deals.Count > 1)
     End Sub
 End Class
