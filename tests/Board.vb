@@ -51,4 +51,19 @@ Public Module Board
         Next
         Return New String(grid)
     End Function
+
+    ''' <summary>
+    ''' Places the tiles as Cells shows them.
+    ''' </summary>
+    Public Sub SetCells(grid As String)
+        For number = 1 To 8
+            Dim cell = grid.IndexOf(CStr(number))
+            Canvas.SetLeft(Tile(number), (cell Mod 3) * 130)
+            Canvas.SetTop(Tile(number), (cell \ 3) * 130)
+        Next
+    End Sub
+
+    Public Function Positions() As String
+        Return String.Join(" ", Enumerable.Range(1, 8).Select(Function(n) $"{n}@{Canvas.GetLeft(Tile(n))},{Canvas.GetTop(Tile(n))}"))
+    End Function
 End Module

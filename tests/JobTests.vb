@@ -33,4 +33,12 @@ Public Class JobTests
         Next
         Assert.True(deals.Count > 1)
     End Sub
+
+    <Fact>
+    Public Sub DraggedTileSlidesOntoTheGapAndNoFurther()
+        Launch()
+        SetCells("12345678.")
+        Host.Execute("drag 8 130 0")
+        Assert.Equal("1234567.8", Cells())
+    End Sub
 End Class
