@@ -41,4 +41,16 @@ Public Class JobTests
         Host.Execute("drag 8 130 0")
         Assert.Equal("1234567.8", Cells())
     End Sub
+
+    <Theory>
+    <InlineData("Green", "#FF2E7D32")>
+    <InlineData("Red", "#FFB71C1C")>
+    <InlineData("Blue", "#FF1E4E9C")>
+    Public Sub ThemeColoursTheBoardAndIsRestored(theme As String, colour As String)
+        Launch($"click RedButton{vbLf}click {theme}Button{vbLf}")
+        For Each screen In {Host.Screen(), Launch(keepFolder:=True)}
+            Assert.Matches($"BackgroundImage ms-appx:///Images/Background{theme}.png \d+ bytes", screen)
+            Assert.Contains($"InnerSurface {colour}", screen)
+        Next
+    End Sub
 End Class
