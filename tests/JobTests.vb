@@ -1,4 +1,6 @@
+Imports System.IO
 Imports System.Text.RegularExpressions
+Imports Windows.Storage.AccessCache
 Imports Windows.UI.Xaml
 Imports Xunit
 
@@ -10,6 +12,12 @@ Public Class JobTests
 
     Private Shared Function Dealt() As String
         Return String.Concat(Cells().Where(Function(c) c <> "."c).Order())
+    End Function
+
+    Private Shared Function Picture(extension As String, size As Integer) As String
+        Dim picked = Path.Combine(Directory.CreateTempSubdirectory().FullName, "picture" & extension)
+        File.WriteAllBytes(picked, New Byte(size - 1) {})
+        Return picked
     End Function
 
     <Fact>
@@ -52,5 +60,26 @@ Public Class JobTests
             Assert.Matches($"BackgroundImage ms-appx:///Images/Background{theme}.png \d+ bytes", screen)
             Assert.Contains($"InnerSurface {colour}", screen)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub PickedWallpaperIsShownAndRestored()
+        Launch($"click SetWallpaperButton{vbLf}{Picture(".png", 10)}{vbLf}click SetWallpaperButton{vbLf}{Picture(".jpg", 20)}{vbLf}")
+        Assert.Single(StorageApplicationPermissions.FutureAccessList.Entries)
+        Assert.Contains("WallpaperImage 20 bytes", Launch(keepFolder:=True))
+    End Sub
+
+    <Fact>
+    Public Sub CancelledPickKeepsTheWallpaper()
+        Launch($"click SetWallpaperButton{vbLf}{Picture(".png", 10)}{vbLf}click SetWallpaperButton{vbLf}{vbLf}click SetWallpaperButton{vbLf}{Picture(".txt", 30)}{vbLf}")
+        Assert.Contains("WallpaperImage 10 bytes", Host.Screen())
+        Assert.Contains("WallpaperImage 10 bytes", Launch(keepFolder:=True))
+    End Sub
+
+    <Fact>
+    Public Sub RemovedWallpaperIsForgotten()
+        Launch($"click SetWallpaperButton{vbLf}{Picture(".png", 10)}{vbLf}click RemoveWallpaperButton{vbLf}")
+        Assert.Contains("WallpaperImage none", Host.Screen())
+        Assert.Contains("WallpaperImage none", Launch(keepFolder:=True))
     End Sub
 End Class
