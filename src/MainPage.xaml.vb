@@ -36,11 +36,16 @@ Public NotInheritable Class MainPage
         If fileCount > 0 Then
             Dim entry = StorageApplicationPermissions.FutureAccessList.Entries.First()
             Dim token = entry.Token
-            Dim file As StorageFile = Await StorageApplicationPermissions.FutureAccessList.GetFileAsync(token)
-            Dim rndStream As IRandomAccessStream = Await file.OpenAsync(FileAccessMode.Read)
-            Dim bmp As BitmapImage = New BitmapImage()
-            bmp.SetSource(rndStream)
-            WallpaperImage.Source = bmp
+            Try
+                Dim file As StorageFile = Await StorageApplicationPermissions.FutureAccessList.GetFileAsync(token)
+                Dim rndStream As IRandomAccessStream = Await file.OpenAsync(FileAccessMode.Read)
+                Dim bmp As BitmapImage = New BitmapImage()
+                bmp.SetSource(rndStream)
+                rndStream.Dispose()
+                WallpaperImage.Source = bmp
+            Catch ex As IO.FileNotFoundException
+                ' The stored file was deleted or moved since it was picked, so no wallpaper is shown.
+            End Try
         End If
     End Sub
 
@@ -63,6 +68,7 @@ Public NotInheritable Class MainPage
             Dim rndStream As IRandomAccessStream = Await file.OpenAsync(FileAccessMode.Read)
             Dim bmp As BitmapImage = New BitmapImage()
             bmp.SetSource(rndStream)
+            rndStream.Dispose()
             WallpaperImage.Source = bmp
             ' Clearing first keeps a single entry, which LoadWallpaper and RemoveWallpaper rely on
             ' when they take the first one.

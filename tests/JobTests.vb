@@ -82,4 +82,12 @@ Public Class JobTests
         Assert.Contains("WallpaperImage none", Host.Screen())
         Assert.Contains("WallpaperImage none", Launch(keepFolder:=True))
     End Sub
+
+    <Fact>
+    Public Sub DeletedWallpaperFileLaunchesWithoutWallpaper()
+        Dim picked = Picture(".png", 10)
+        Launch($"click SetWallpaperButton{vbLf}{picked}{vbLf}")
+        File.Delete(picked)
+        Assert.Contains("WallpaperImage none", Launch(keepFolder:=True))
+    End Sub
 End Class

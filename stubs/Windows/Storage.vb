@@ -111,6 +111,7 @@ End Namespace
 Namespace Windows.Storage.Streams
 
     Public Interface IRandomAccessStream
+        Inherits IDisposable
         Function AsStream() As Stream
     End Interface
 
