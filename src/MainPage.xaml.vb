@@ -140,20 +140,20 @@ Public NotInheritable Class MainPage
 
 
     Private Sub LoadTheme()
-        Dim roamingSettings As ApplicationDataContainer = ApplicationData.Current.LocalSettings
+        Dim localSettings As ApplicationDataContainer = ApplicationData.Current.LocalSettings
         ' On first run no container exists, so the blue fill set in XAML stays.
-        If roamingSettings.Containers.ContainsKey("ThemeContainer") Then
-            Dim theme As String = CStr(roamingSettings.Containers("ThemeContainer").Values("ThemeSetting"))
+        If localSettings.Containers.ContainsKey("ThemeContainer") Then
+            Dim theme As String = CStr(localSettings.Containers("ThemeContainer").Values("ThemeSetting"))
             SetTheme(theme)
         End If
     End Sub
 
 
     Private Sub SetTheme(theme As String)
-        Dim roamingSettings As ApplicationDataContainer = ApplicationData.Current.LocalSettings
+        Dim localSettings As ApplicationDataContainer = ApplicationData.Current.LocalSettings
         ' Always opens the existing container or creates it, so the indexed write below cannot
         ' miss it.
-        roamingSettings.CreateContainer("ThemeContainer", ApplicationDataCreateDisposition.Always)
+        localSettings.CreateContainer("ThemeContainer", ApplicationDataCreateDisposition.Always)
         Dim bitmap = New BitmapImage()
         ' An unmatched theme starts no animation, yet is still stored and an empty bitmap replaces
         ' the background.
@@ -168,7 +168,7 @@ Public NotInheritable Class MainPage
                 bitmap.UriSource = New Uri(Me.BaseUri, "/Images/BackgroundRed.png")
                 RedThemeStoryboard.Begin()
         End Select
-        roamingSettings.Containers("ThemeContainer").Values("ThemeSetting") = theme
+        localSettings.Containers("ThemeContainer").Values("ThemeSetting") = theme
         BackgroundImage.Source = bitmap
     End Sub
 End Class
