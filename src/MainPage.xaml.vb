@@ -73,7 +73,7 @@ Public NotInheritable Class MainPage
             ' Clearing first keeps a single entry, which LoadWallpaper and RemoveWallpaper rely on
             ' when they take the first one.
             StorageApplicationPermissions.FutureAccessList.Clear()
-            Dim token As String = StorageApplicationPermissions.FutureAccessList.Add(file)
+            StorageApplicationPermissions.FutureAccessList.Add(file)
         End If
     End Sub
 
