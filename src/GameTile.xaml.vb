@@ -347,7 +347,7 @@ Public NotInheritable Class SlideTile
         x = Canvas.GetLeft(Me)
         ' A tile moves vertically only while its left edge sits exactly on a column, so it cannot
         ' leave its column partway through a drag.
-        If x = 0 Or x = 130 Or x = 260 Then
+        If x = LOWER_BOUND Or x = TILE_WIDTH Or x = UPPER_BOUND Then
             Canvas.SetTop(Me, y - SHIFT)
             MoveTileAbove(e)
         End If
@@ -371,7 +371,7 @@ Public NotInheritable Class SlideTile
     Private Sub MoveTileDownwards(e As DragDeltaEventArgs)
         y = Canvas.GetTop(Me)
         x = Canvas.GetLeft(Me)
-        If x = 0 Or x = 130 Or x = 260 Then
+        If x = LOWER_BOUND Or x = TILE_WIDTH Or x = UPPER_BOUND Then
             Canvas.SetTop(Me, y + SHIFT)
             MoveTileBelow(e)
         End If
@@ -391,7 +391,7 @@ Public NotInheritable Class SlideTile
     Private Sub MoveTileLeft(e As DragDeltaEventArgs)
         y = Canvas.GetTop(Me)
         x = Canvas.GetLeft(Me)
-        If y = 0 Or y = 130 Or y = 260 Then
+        If y = LOWER_BOUND Or y = TILE_HEIGHT Or y = UPPER_BOUND Then
             Canvas.SetLeft(Me, x - SHIFT)
             MoveLeftTile(e)
         End If
@@ -411,7 +411,7 @@ Public NotInheritable Class SlideTile
     Private Sub MoveTileRight(e As DragDeltaEventArgs)
         y = Canvas.GetTop(Me)
         x = Canvas.GetLeft(Me)
-        If y = 0 Or y = 130 Or y = 260 Then
+        If y = LOWER_BOUND Or y = TILE_HEIGHT Or y = UPPER_BOUND Then
             Canvas.SetLeft(Me, x + SHIFT)
             MoveRightTile(e)
         End If
